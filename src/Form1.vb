@@ -312,7 +312,9 @@ Public Class Form1
 
     Private Sub Form1_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
         '最小化されたときはウィンドウを非表示とする
-        If Me.WindowState = FormWindowState.Minimized Then
+        ' While the tray icon shows, the window is already hidden: Mono raises Resize, still
+        ' minimised, when a restore shows the window again.
+        If Me.WindowState = FormWindowState.Minimized And Not NotifyIcon1.Visible Then
             '非表示とする
             Me.Visible = False
             '通知アイコンの表示
