@@ -79,7 +79,7 @@ Public Class Form1Tests
             For Each name In {"a.txt", "b.txt", "taken.txt"}
                 File.WriteAllText(Path.Combine(watched, name), name)
             Next
-            PumpUntil(Function() LogLines(f).Length >= 7)
+            PumpUntil(Function() LogLines(f).Length >= 8)
 
             Dim lines = LogLines(f)
             For Each name In {"a.txt", "b.txt"}
