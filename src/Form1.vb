@@ -5,10 +5,11 @@ Public Class Form1
 
     Dim oldfPath() As String = {}
     ''' <summary>
-    ''' Shared retry count for GetFileList, FileCopier and LogWriter. Each of them resets it to 0
-    ''' after a success.
+    ''' Shared retry count for GetFileList and FileCopier. Each of them resets it to 0 after a
+    ''' success. LogWriter keeps its own count in LogRetryCounter.
     ''' </summary>
     Dim RetryCounter As Integer = 0
+    Dim LogRetryCounter As Integer = 0
     Dim rnd = New Random
     ''' <summary>
     ''' Random.Next excludes its upper bound, so the ID always has seven digits, from 1000000 to
@@ -519,13 +520,13 @@ Public Class Form1
 
             ' An IOException, such as another process holding the log, is retried every 500 ms.
             ' After 5 tries (about 2.5 seconds) it gives up, leaving only the label message.
-            If RetryCounter = 5 Then
+            If LogRetryCounter = 5 Then
                 Label6.Text = "Logファイルへの書き込みができません。"
-                RetryCounter = 0
+                LogRetryCounter = 0
                 Exit Sub
             Else
                 Label6.Text = ""
-                RetryCounter = RetryCounter + 1
+                LogRetryCounter = LogRetryCounter + 1
             End If
 
             basePath = Path.Combine(appPath, "Log.txt")
@@ -536,7 +537,7 @@ Public Class Form1
             Filewriter.Write("ID" & intResult.ToString & vbTab & wLog & vbCrLf)
             Filewriter.Close()
 
-            RetryCounter = 0
+            LogRetryCounter = 0
 
         Catch ex As IOException
             Threading.Thread.Sleep(500)

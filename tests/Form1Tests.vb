@@ -152,6 +152,25 @@ Public Class Form1Tests
         Finally
             Directory.Delete(LogPath)
         End Try
+
+        ' A log held by another process after copy retries is still given up after 5 tries.
+        Dim watched = NewFolder(), destination = NewFolder()
+        Dim target = File.Open(Path.Combine(destination, "a.txt"), FileMode.Create, FileAccess.ReadWrite, FileShare.None)
+        Dim holder As New Threading.Thread(Sub()
+                                               Threading.Thread.Sleep(4000)
+                                               Using File.Open(LogPath, FileMode.Append, FileAccess.Write, FileShare.None)
+                                                   target.Dispose()
+                                                   Threading.Thread.Sleep(5000)
+                                               End Using
+                                           End Sub)
+        Using f = Shown()
+            StartWatching(f, watched, destination)
+            File.WriteAllText(Path.Combine(watched, "a.txt"), "a")
+            holder.Start()
+            PumpUntil(Function() Not holder.IsAlive)
+            Assert.Equal("a", File.ReadAllText(Path.Combine(destination, "a.txt")))
+            Assert.Equal("Logファイルへの書き込みができません。", f.Label6.Text)
+        End Using
     End Sub
 
     <Fact>
