@@ -128,8 +128,10 @@ Public Class Form1
         NotifyIcon1.Text = "フォルダ監視プログラム：監視中"
         Dim myAsm As Assembly = Assembly.GetExecutingAssembly()
         Dim myIcon As New Icon(myAsm.getManifestResourceStream("WindowsApplication1.icon2.ico"))
+        Dim oldIcon As Icon = NotifyIcon1.Icon
         Me.Icon = myIcon
         NotifyIcon1.Icon = myIcon
+        oldIcon.Dispose()
 
         '入力項目無効
         TextBox1.Enabled = False
@@ -170,8 +172,10 @@ Public Class Form1
         NotifyIcon1.Text = "フォルダ監視プログラム：停止"
         Dim myAsm As Assembly = Assembly.GetExecutingAssembly()
         Dim myIcon As New Icon(myAsm.getManifestResourceStream("WindowsApplication1.icon1.ico"))
+        Dim oldIcon As Icon = NotifyIcon1.Icon
         Me.Icon = myIcon
         NotifyIcon1.Icon = myIcon
+        oldIcon.Dispose()
 
         '入力項目有効
         TextBox1.Enabled = True
