@@ -538,8 +538,11 @@ Public Class Form1
 
             ' Every line starts with this run's ID, which Label7 also shows, so lines from
             ' separate runs in the one log file can be told apart.
-            Filewriter.Write("ID" & intResult.ToString & vbTab & wLog & vbCrLf)
-            Filewriter.Close()
+            Try
+                Filewriter.Write("ID" & intResult.ToString & vbTab & wLog & vbCrLf)
+            Finally
+                Filewriter.Close()
+            End Try
 
             LogRetryCounter = 0
 
