@@ -54,7 +54,7 @@ Public Class Form1
         End If
 
         '存在しない「監視するフォルダ」が指定された場合
-        If Not Directory.Exists(TextBox1.Text.ToString) Then
+        If Not Directory.Exists(TextBox1.Text) Then
             ToolTip1.Show("指定したフォルダは存在しません。", TextBox1, 10, -10, 3000)
 
             Exit Sub
@@ -90,7 +90,7 @@ Public Class Form1
         End If
 
         '存在しない「コピー先フォルダ」が指定された場合
-        If Not Directory.Exists(TextBox3.Text.ToString) Then
+        If Not Directory.Exists(TextBox3.Text) Then
             ToolTip1.Show("指定したフォルダは存在しません。", TextBox3, 10, -10, 3000)
 
             Exit Sub
@@ -243,8 +243,8 @@ Public Class Form1
         Dim sFileName As String() = e.Data.GetData(DataFormats.FileDrop, False)
 
         'ドラッグされたのがフォルダの場合
-        If Directory.Exists(sFileName(0).ToString) Then
-            TextBox1.Text = sFileName(0).ToString
+        If Directory.Exists(sFileName(0)) Then
+            TextBox1.Text = sFileName(0)
         End If
     End Sub
 
@@ -262,8 +262,8 @@ Public Class Form1
         Dim sFileName As String() = e.Data.GetData(DataFormats.FileDrop, False)
 
         'ドラッグされたのがフォルダの場合
-        If Directory.Exists(sFileName(0).ToString) Then
-            TextBox3.Text = sFileName(0).ToString
+        If Directory.Exists(sFileName(0)) Then
+            TextBox3.Text = sFileName(0)
         End If
     End Sub
 
