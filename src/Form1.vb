@@ -27,8 +27,7 @@ Public Class Form1
         NotifyIcon1.Visible = False
 
         'アイコン読込
-        Dim myAsm As Assembly = Assembly.GetExecutingAssembly()
-        Dim myIcon As New Icon(myAsm.getManifestResourceStream("WindowsApplication1.icon1.ico"))
+        Dim myIcon As New Icon(Assembly.GetExecutingAssembly().GetManifestResourceStream("WindowsApplication1.icon1.ico"))
         Me.Icon = myIcon
         NotifyIcon1.Icon = myIcon
 
@@ -126,8 +125,7 @@ Public Class Form1
 
         'アイコン2設定
         NotifyIcon1.Text = "フォルダ監視プログラム：監視中"
-        Dim myAsm As Assembly = Assembly.GetExecutingAssembly()
-        Dim myIcon As New Icon(myAsm.getManifestResourceStream("WindowsApplication1.icon2.ico"))
+        Dim myIcon As New Icon(Assembly.GetExecutingAssembly().GetManifestResourceStream("WindowsApplication1.icon2.ico"))
         Dim oldIcon As Icon = NotifyIcon1.Icon
         Me.Icon = myIcon
         NotifyIcon1.Icon = myIcon
@@ -170,8 +168,7 @@ Public Class Form1
 
         'アイコン1設定
         NotifyIcon1.Text = "フォルダ監視プログラム：停止"
-        Dim myAsm As Assembly = Assembly.GetExecutingAssembly()
-        Dim myIcon As New Icon(myAsm.getManifestResourceStream("WindowsApplication1.icon1.ico"))
+        Dim myIcon As New Icon(Assembly.GetExecutingAssembly().GetManifestResourceStream("WindowsApplication1.icon1.ico"))
         Dim oldIcon As Icon = NotifyIcon1.Icon
         Me.Icon = myIcon
         NotifyIcon1.Icon = myIcon
