@@ -15,14 +15,14 @@ Public Class Form1
     ''' Random.Next excludes its upper bound, so the ID always has seven digits, from 1000000 to
     ''' 9999998.
     ''' </summary>
-    Dim intResult = rnd.Next(1000000, 9999999)
+    Dim RunID = rnd.Next(1000000, 9999999)
 
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         '共通初期化
         Label5.Text = ""
         NotifyIcon1.Text = "フォルダ監視プログラム：停止"
-        Label7.Text = "ID" & intResult.ToString
+        Label7.Text = "ID" & RunID.ToString
         Label6.Text = ""
         NotifyIcon1.Visible = False
 
@@ -60,8 +60,8 @@ Public Class Form1
         End If
 
         '「監視する間隔」が数値ではない
-        Dim dbPlace As Double
-        If Double.TryParse(TextBox2.Text, dbPlace) = False Then
+        Dim dbInterval As Double
+        If Double.TryParse(TextBox2.Text, dbInterval) = False Then
             ToolTip1.Show("監視する間隔を入力してください（単位は「秒」）。", TextBox2, 10, -10, 3000)
 
             Exit Sub
@@ -371,7 +371,7 @@ Public Class Form1
         Dim di As DirectoryInfo
         Dim cnt As Integer
         Dim zPaths() As String = {}
-        Dim fileName() As FileInfo
+        Dim files() As FileInfo
 
         '引数をディレクトリオブジェクトに設定
         di = New DirectoryInfo(ipath)
@@ -406,13 +406,13 @@ Public Class Form1
                 RetryCounter = RetryCounter + 1
             End If
 
-            fileName = di.GetFiles()
+            files = di.GetFiles()
 
             ' GetFiles lists only files directly in the folder, not subfolders. An empty folder
             ' gives an empty array (UBound -1), which the tick loop skips.
-            For cnt = 0 To UBound(fileName)
+            For cnt = 0 To UBound(files)
                 ReDim Preserve zPaths(UBound(zPaths) + 1)
-                zPaths(UBound(zPaths)) = fileName(cnt).FullName
+                zPaths(UBound(zPaths)) = files(cnt).FullName
             Next
 
             RetryCounter = 0
@@ -505,7 +505,7 @@ Public Class Form1
     '-----------------------------------------------
     Public Sub LogWriter(ByVal wLog As String)
         Dim appPath As String
-        Dim basePath As String
+        Dim logPath As String
         Dim Filewriter As System.IO.StreamWriter
 
         appPath = Application.StartupPath
@@ -530,13 +530,13 @@ Public Class Form1
                 LogRetryCounter = LogRetryCounter + 1
             End If
 
-            basePath = Path.Combine(appPath, "Log.txt")
-            Filewriter = New System.IO.StreamWriter(basePath, True, System.Text.Encoding.GetEncoding("utf-8"))
+            logPath = Path.Combine(appPath, "Log.txt")
+            Filewriter = New System.IO.StreamWriter(logPath, True, System.Text.Encoding.GetEncoding("utf-8"))
 
             ' Every line starts with this run's ID, which Label7 also shows, so lines from
             ' separate runs in the one log file can be told apart.
             Try
-                Filewriter.Write("ID" & intResult.ToString & vbTab & wLog & vbCrLf)
+                Filewriter.Write("ID" & RunID.ToString & vbTab & wLog & vbCrLf)
             Finally
                 Filewriter.Close()
             End Try
